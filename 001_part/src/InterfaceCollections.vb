@@ -157,7 +157,7 @@ Public Class VBNamespaceCollection
         Return False
     End Function
 
-    Public ReadOnly Property Item(ByVal Index As Integer) As VBNamespace
+    Public Default ReadOnly Property Item(ByVal Index As Integer) As VBNamespace
         Get
             Return CType(Me.List.Item(Index), VBNamespace)
         End Get
@@ -166,7 +166,7 @@ Public Class VBNamespaceCollection
     ''' <summary>
     ''' Returns the first namespace whose name matches ignoring case, or Nothing.
     ''' </summary>
-    Public ReadOnly Property Item(ByVal Name As String) As VBNamespace
+    Public Default ReadOnly Property Item(ByVal Name As String) As VBNamespace
         Get
             For Each s As VBNamespace In Me.List
                 If s.Name.ToLower = Name.ToLower Then

@@ -1,0 +1,32 @@
+''' <summary>
+''' The start: App [/root:NAME] [/prefix:TEXT] assembly.dll output.xml file.vb [file.vb ...]
+''' </summary>
+Public Module Program
+    Public Function Main(ByVal args() As String) As Integer
+        Dim Generator As New DocGeneration
+        Dim Files As New ArrayList
+        For Each arg As String In args
+            If arg.ToLower.StartsWith("/root:") Then
+                Generator.RootNamespace = arg.Substring(6)
+            ElseIf arg.ToLower.StartsWith("/prefix:") Then
+                Generator.DocPrefix = arg.Substring(8)
+            Else
+                Files.Add(arg)
+            End If
+        Next
+        If Files.Count < 3 Then
+            Console.WriteLine("usage: App [/root:NAME] [/prefix:TEXT] <assembly.dll> <output.xml> <file.vb> [<file.vb> ...]")
+            Return 1
+        End If
+        Generator.AssemblyFile = Files(0)
+        Generator.Destination = Files(1)
+        Files.RemoveRange(0, 2)
+        Try
+            Generator.ParseFiles(Files)
+        Catch ex As Exception
+            Console.WriteLine(ex.Message)
+            Return 1
+        End Try
+        Return 0
+    End Function
+End Module
