@@ -119,7 +119,7 @@ Public Class VBFunctionCollection
     Public ReadOnly Property Item(ByVal Name As String, ByVal Args As VBTypeCollection) As VBFunction
         Get
             For Each s As VBFunction In List
-                If s.Name = Name Then
+                If s.Name = Name AndAlso Args.Count = s.Arguments.Count Then
                     Dim IsCorrectFunction As Boolean = True
                     Dim ArgType As String
                     Dim i As Integer = 0
@@ -129,9 +129,6 @@ Public Class VBFunctionCollection
                         End If
                         i += 1
                     Next
-                    If Not Args.Count = s.Arguments.Count Then
-                        IsCorrectFunction = False
-                    End If
 
                     If IsCorrectFunction Then
                         Return s

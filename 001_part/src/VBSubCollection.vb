@@ -39,7 +39,7 @@ Public Class VBSubCollection
     Public ReadOnly Property Item(ByVal Name As String, ByVal Args As VBTypeCollection) As VBSub
         Get
             For Each s As VBSub In List
-                If s.Name = Name Then
+                If s.Name = Name AndAlso Args.Count = s.Arguments.Count Then
                     Dim IsCorrectSub As Boolean = True
                     Dim ArgType As String
                     Dim i As Integer = 0
@@ -49,11 +49,6 @@ Public Class VBSubCollection
                         End If
                         i += 1
                     Next
-                    ' A count mismatch rejects the candidate even when every listed type matched.
-                    ' For example, Args ("String") does not match a sub taking (String, Integer).
-                    If Not Args.Count = s.Arguments.Count Then
-                        IsCorrectSub = False
-                    End If
 
                     If IsCorrectSub Then
                         Return s
