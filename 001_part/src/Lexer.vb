@@ -146,11 +146,11 @@ Public Class Lexer
         Private CommentLines As New ArrayList
         Private LinesFromLastTokenArray As New ArrayList
         Private DeleteLinesNextTime As Boolean
+        ' This flag is kept between calls. After a non-comment line, the next line break clears
+        ' the collected comments. Only comments with no code line between them and the keyword
+        ' survive.
+        Private CheckComments As Boolean
         Public Function NextToken() As Token
-            ' This flag is local, so it starts False on every call. After a non-comment line, the
-            ' next line break clears the collected comments. Only comments with no code line
-            ' between them and the keyword survive.
-            Dim CheckComments As Boolean
             While (Not reader.Eos)
                 Dim found As Boolean = True
                 Dim LineString As String = reader.GetLine

@@ -16,6 +16,16 @@ Public Class LexerTests
         Assert.Equal(Token.TokenType.EOF, l.NextToken.Type)
     End Sub
 
+    <Fact>
+    Public Sub ForgetsAContainersCommentAfterItsLine()
+        Dim l As New Lexer("' <summary>A.</summary>" & vbCrLf & _
+            "Public Class A" & vbCrLf & _
+            "  ' <summary>B.</summary>" & vbCrLf & _
+            "  Public Sub B()" & vbCrLf)
+        l.NextToken()
+        Assert.Equal(Token.TokenType.Sub_, l.NextToken.Type)
+        Assert.Equal(New Object() {"' <summary>B.</summary>" & vbCr}, l.GetComments.ToArray)
+    End Sub
 End Class
 
 Public Class VBParserTests
