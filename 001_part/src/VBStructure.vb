@@ -1,22 +1,17 @@
 Imports System.Collections
 ''' <summary>
-''' Container for a Structure line. It keeps its name, comments and imported namespaces.
+''' Container for a Structure line. It keeps its name, comments, imported namespaces and members.
 ''' </summary>
 Public Class VBStructure
         Implements ISubroutineContainer
         Private mvar_Name As String
         Dim mvar_Events As New VBEventCollection
-        ''' <summary>
-        ''' This getter and the Enums, Properties, Functions and Subs getters return a new empty
-        ''' collection on every call, and their setters keep nothing. Members added through them are
-        ''' not retained.
-        ''' </summary>
         Public Property Events() As VBEventCollection Implements ISubroutineContainer.Events
             Get
-                Return New VBEventCollection
+                Return mvar_Events
             End Get
             Set(ByVal Value As VBEventCollection)
-
+                mvar_Events = Value
             End Set
         End Property
 
@@ -32,39 +27,43 @@ Public Class VBStructure
             Return newStructure
         End Function
 
+        Dim mvar_Enums As New VBEnumCollection
         Public Property Enums() As VBEnumCollection Implements ISubroutineContainer.Enums
             Get
-                Return New VBEnumCollection
+                Return mvar_Enums
             End Get
             Set(ByVal Value As VBEnumCollection)
-
+                mvar_Enums = Value
             End Set
         End Property
 
+        Dim mvar_Properties As New VBPropertyCollection
         Public Property Properties() As VBPropertyCollection Implements ISubroutineContainer.Properties
             Get
-                Return New VBPropertyCollection
+                Return mvar_Properties
             End Get
             Set(ByVal Value As VBPropertyCollection)
-
+                mvar_Properties = Value
             End Set
         End Property
 
+        Dim mvar_Functions As New VBFunctionCollection
         Public Property Functions() As VBFunctionCollection Implements ISubroutineContainer.Functions
             Get
-                Return New VBFunctionCollection
+                Return mvar_Functions
             End Get
             Set(ByVal Value As VBFunctionCollection)
-
+                mvar_Functions = Value
             End Set
         End Property
 
+        Dim mvar_Subs As New VBSubCollection
         Public Property Subs() As VBSubCollection Implements ISubroutineContainer.Subs
             Get
-                Return New VBSubCollection
+                Return mvar_Subs
             End Get
             Set(ByVal Value As VBSubCollection)
-
+                mvar_Subs = Value
             End Set
         End Property
 

@@ -32,6 +32,7 @@ Public Class ProgramTests
         Assert.Contains("The radius.", Members("P:Sample.Shapes.Circle.Radius"))
         Assert.Contains("Raised on change.", Members("E:Sample.Shapes.Circle.Changed"))
         Assert.Contains("Red one.", Members("F:Sample.Shapes.Circle.Colors.Red"))
+        Assert.Contains("Shifted.", Members("M:Sample.Shapes.Point.Shift(System.Int32)"))
     End Sub
 
     <Fact>
