@@ -313,8 +313,8 @@ Public Class DocGeneration
         Writer.WriteStartElement("doc")
         Writer.WriteStartElement("assembly")
 
-        ' Only the file name is kept, e.g. "bin\App.dll" becomes "App.dll".
-        Writer.WriteString(mvar_AssemblyFile.Substring(mvar_AssemblyFile.LastIndexOf("\") + 1))
+        ' Only the file name is kept, e.g. "bin/App.dll" becomes "App.dll".
+        Writer.WriteString(mvar_AssemblyFile.Substring(mvar_AssemblyFile.LastIndexOf(Path.DirectorySeparatorChar) + 1))
 
         Writer.WriteEndElement()
         Writer.WriteStartElement("members")

@@ -25,6 +25,7 @@ Public Class ProgramTests
     Public Sub DocumentsALibraryFromItsSourceAndAssembly()
         Dim Assembly As String = Nothing
         Dim Members As Dictionary(Of String, String) = Document(Path.GetTempPath, InOutput("Sample.dll"), CrLfSource("Shapes.vb"), Assembly)
+        Assert.Equal("Sample.dll", Assembly)
         Assert.Contains("<see cref=""M:Sample.Shapes.Circle.Area"">its area</see>", Members("T:Sample.Shapes.Circle"))
         Assert.Contains("Makes one.", Members("M:Sample.Shapes.Circle.#ctor(System.Double)"))
         Assert.Contains("Scales it.", Members("M:Sample.Shapes.Circle.Scale(System.Double,System.String)"))
