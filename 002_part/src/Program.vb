@@ -2,6 +2,8 @@
 ''' The start: App [/root:NAME] [/prefix:TEXT] assembly.dll output.xml file.vb [file.vb ...]
 ''' </summary>
 Public Module Program
+    Private AssemblyFolder As String
+
     Public Function Main(ByVal args() As String) As Integer
         Dim Generator As New DocGeneration
         Dim Files As New ArrayList
@@ -19,6 +21,8 @@ Public Module Program
             Return 1
         End If
         Generator.AssemblyFile = Files(0)
+        AssemblyFolder = Path.GetDirectoryName(Path.GetFullPath(Files(0)))
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf LoadBesideAssembly
         Generator.Destination = Files(1)
         Files.RemoveRange(0, 2)
         Try
@@ -28,5 +32,17 @@ Public Module Program
             Return 1
         End Try
         Return 0
+    End Function
+
+    ''' <summary>
+    ''' Loads an assembly that the runtime asks for from the folder of the assembly being
+    ''' documented, if the DLL is there.
+    ''' </summary>
+    Private Function LoadBesideAssembly(ByVal sender As Object, ByVal e As ResolveEventArgs) As Assembly
+        Dim DllFile As String = Path.Combine(AssemblyFolder, New AssemblyName(e.Name).Name & ".dll")
+        If File.Exists(DllFile) Then
+            Return AssemblyUtitlities.LoadAssembly(DllFile)
+        End If
+        Return Nothing
     End Function
 End Module

@@ -37,6 +37,16 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub DocumentsAnAssemblyThatUsesAnotherBesideIt()
+        Dim Assembly As String = Nothing
+        For Each AssemblyFile As String In New String() {InOutput("Sample2.dll"), "Sample2.dll"}
+            Dim Members As Dictionary(Of String, String) = Document(AppContext.BaseDirectory, AssemblyFile, CrLfSource("Ring.vb"), Assembly)
+            Assert.Contains("cref=""T:Sample.Shapes.Circle""", Members("T:Sample2.Ring"))
+            Assert.True(Members.ContainsKey("M:Sample2.Ring.#ctor(System.Double)"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub FailsWithExitCodeOne()
         Assert.Equal(1, Program.Main(New String() {"Sample.dll", "out.xml"}))
         Assert.Equal(1, Program.Main(New String() {InOutput("Missing.dll"), Path.GetTempFileName(), TempFile("")}))
