@@ -64,6 +64,7 @@ Public Class VBParserTests
         Assert.Equal(New String() {"Red", "Green"}, (From m As VBEnumMember In Colors.Members Select m.Name).ToArray)
         Assert.Equal(1, Colors.Members.Item("Red").CommentLines.Count)
         Assert.Empty(Colors.Members.Item("Green").CommentLines)
+        Assert.Equal("Sides", Shapes.Interfaces.Item("IShape").Functions.Item(0).Name)
         Assert.Equal("Twice", Shapes.Modules.Item("Helpers").Functions.Item(0).Name)
     End Sub
 
