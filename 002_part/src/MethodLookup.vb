@@ -25,7 +25,7 @@ Public Class MethodLookup
 
     ''' <summary>
     ''' Each call replaces the whole tree. Only the given assembly and its direct references are
-    ''' read, not references of references.
+    ''' read, each with the types it forwards, not references of references.
     ''' </summary>
     Public Sub CreateTree(ByVal AssemblyFile As String)
         Tree = New VBNamespaceCollection
@@ -81,7 +81,7 @@ Public Class MethodLookup
             Console.WriteLine(Tab & "reading {0}", CurrentAssembly.GetName.Name)
 
             'build the namespace tree for this assembly
-            For Each CurrentType As Type In CurrentAssembly.GetTypes
+            For Each CurrentType As Type In CurrentAssembly.GetTypes.Concat(CurrentAssembly.GetForwardedTypes)
 
                 'add the namespace if it is not in namespace collection already
                 If Not CurrentType.Namespace Is Nothing AndAlso _

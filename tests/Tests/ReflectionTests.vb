@@ -19,5 +19,6 @@ Public Class MethodLookupTests
         Assert.Equal("N:Sample.Shapes", Lookup.SearchForName("sample.shapes", "Circle", "Sample", New ArrayList))
         Assert.Equal("T:Sample.Shapes.Point", Lookup.SearchForName("Point", "Circle", "Sample.Shapes", New ArrayList))
         Assert.Null(Lookup.SearchForName("Square", "Circle", "Sample.Shapes", New ArrayList))
+        Assert.Equal("T:System.String", Lookup.SearchForName("System.String", "Circle", "Sample.Shapes", New ArrayList))
     End Sub
 End Class
