@@ -21,11 +21,11 @@ Public Module Program
             Return 1
         End If
         Generator.AssemblyFile = Files(0)
-        AssemblyFolder = Path.GetDirectoryName(Path.GetFullPath(Files(0)))
-        AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf LoadBesideAssembly
         Generator.Destination = Files(1)
         Files.RemoveRange(0, 2)
         Try
+            AssemblyFolder = Path.GetDirectoryName(Path.GetFullPath(Generator.AssemblyFile))
+            AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf LoadBesideAssembly
             Generator.ParseFiles(Files)
         Catch ex As Exception
             Console.WriteLine(ex.Message)

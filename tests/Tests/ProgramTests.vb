@@ -50,5 +50,6 @@ Public Class ProgramTests
     Public Sub FailsWithExitCodeOne()
         Assert.Equal(1, Program.Main(New String() {"Sample.dll", "out.xml"}))
         Assert.Equal(1, Program.Main(New String() {InOutput("Missing.dll"), Path.GetTempFileName(), TempFile("")}))
+        Assert.Equal(1, Program.Main(New String() {"", Path.GetTempFileName(), TempFile("")}))
     End Sub
 End Class
