@@ -192,7 +192,12 @@ Public Class VBParser
 
                     Case Token.TokenType.Property_
 
-                        Dim newProperty As VBProperty = VBProperty.Parse(Info)
+                        Dim newProperty As VBProperty
+                        Try
+                            newProperty = VBProperty.Parse(Info)
+                        Catch
+                            Exit Select
+                        End Try
                         GetCurrentSubroutineContainer().Properties.Add(newProperty)
 
                         If TypeOf (GetCurrentSubroutineContainer()) Is VBInterface Then
@@ -202,7 +207,12 @@ Public Class VBParser
 
                     Case Token.TokenType.Function_
 
-                        Dim newFunction As VBFunction = VBFunction.Parse(Info)
+                        Dim newFunction As VBFunction
+                        Try
+                            newFunction = VBFunction.Parse(Info)
+                        Catch
+                            Exit Select
+                        End Try
                         GetCurrentSubroutineContainer().Functions.Add(newFunction)
 
                         If TypeOf (GetCurrentSubroutineContainer()) Is VBInterface Then

@@ -73,7 +73,8 @@ Public Class VBParserTests
         Dim p As New VBParser("Public Class C" & vbCrLf & _
             "  Public Sub F(ByVal a As Integer)" & vbCrLf & "  End Sub" & vbCrLf & _
             "  Public Sub F(ByVal a As String, ByVal b As Integer)" & vbCrLf & "  End Sub" & vbCrLf & _
-            "  Public Function G(ByVal a As Integer) As Long" & vbCrLf & "  End Function" & vbCrLf & _
+            "  Public Function G(ByVal a As Integer) As Long" & vbCrLf & "    Exit Function" & vbCrLf & "  End Function" & vbCrLf & _
+            "  Public ReadOnly Property P() As Long" & vbCrLf & "    Get" & vbCrLf & "      Exit Property" & vbCrLf & "    End Get" & vbCrLf & "  End Property" & vbCrLf & _
             "  Public Function G(ByVal a As Long) As Long" & vbCrLf & "  End Function" & vbCrLf & _
             "End Class" & vbCrLf)
         Dim C As VBClass = p.ParseFile()("DEFAULT").Classes("C")
@@ -86,5 +87,6 @@ Public Class VBParserTests
         Types.Clear()
         Types.Add("long")
         Assert.Same(C.Functions.Item(1), C.Functions.Item("G", Types))
+        Assert.Equal(1, C.Properties.Count)
     End Sub
 End Class
