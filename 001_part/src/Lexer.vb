@@ -268,7 +268,7 @@ Public Class Lexer
         ''' <summary>
         ''' After an ident that starts with "end", spaces are kept. This makes "End Class" one
         ''' ident. Each further space is kept too, so "End  Class" with two spaces matches no
-        ''' keyword.
+        ''' keyword. Spaces at the end are dropped, so "End Class ' done" still gives "End Class".
         ''' </summary>
         Private Function ReadIdent(ByVal ch As Char) As String
             Dim ident As String = ch.ToString
@@ -292,7 +292,7 @@ Public Class Lexer
             If Not reader.Eos Then
                 reader.UnGet()
             End If
-            Return ident
+            Return ident.TrimEnd(" "c)
         End Function
         Public Sub ClearComments()
             CommentLines.Clear()

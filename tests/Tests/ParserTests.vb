@@ -5,7 +5,7 @@ Public Class LexerTests
             "' <summary>A.</summary>" & vbCrLf & _
             "Public Class A" & vbCrLf & _
             "  Dim s As String = ""Sub in a string""" & vbCrLf & _
-            "End Class" & vbCrLf)
+            "End Class ' A." & vbCrLf)
         Assert.Equal(Token.TokenType.Imports_, l.NextToken.Type)
         Dim t As Token = l.NextToken
         Assert.Equal(Token.TokenType.Class_, t.Type)
