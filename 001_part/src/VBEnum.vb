@@ -38,10 +38,10 @@ Public Class VBEnum
 
         Dim EnumLine As String = Info.LineString
 
-        ' The name is the last space-separated token. For example, "Public Enum Colors" gives
+        ' The name is the word after "enum". For example, "Public Enum Colors As Byte" gives
         ' "Colors".
         Dim Parts() As String = EnumLine.Split(" ")
-        Result.Name = Parts(Parts.Length - 1)
+        Result.Name = Parts(Array.IndexOf(EnumLine.ToLower.Split(" "), "enum") + 1)
 
         Result.CommentLines = Info.CommentLines
 

@@ -13,6 +13,12 @@ Public Class VBFunction
         ' LastIndexOf gives -1 when there is no "as" token, so TypeIndex is 0 only in that case.
         ' The last "as" is used because argument types come before the return type.
         Dim TypeIndex As Integer = Array.LastIndexOf(PartsLower, "as") + 1
+        ' An "as" still inside the argument parentheses types an argument, so there is no return
+        ' type: "Function Twice(ByVal a As Integer)" gives "Object".
+        Dim BeforeType As String = String.Join(" ", Parts, 0, TypeIndex)
+        If BeforeType.Split("("c).Length > BeforeType.Split(")"c).Length Then
+            TypeIndex = 0
+        End If
 
         Dim Expr As New System.Text.RegularExpressions.Regex("\((.)*")
         ' For example, "Public Function Sum(ByVal a As Integer) As Long" gives the name token
@@ -113,13 +119,13 @@ Public Class VBFunctionCollection
     End Property
 
     ''' <summary>
-    ''' Same matching as the sub collection: exact name, equal argument count, and types compared
-    ''' ignoring case. The first match wins, and Nothing is returned otherwise.
+    ''' Same matching as the sub collection: exact name, equal argument count (none when Arguments
+    ''' is Nothing), and types compared ignoring case. The first match wins, and Nothing is returned otherwise.
     ''' </summary>
     Public ReadOnly Property Item(ByVal Name As String, ByVal Args As VBTypeCollection) As VBFunction
         Get
             For Each s As VBFunction In List
-                If s.Name = Name AndAlso Args.Count = s.Arguments.Count Then
+                If s.Name = Name AndAlso Args.Count = If(s.Arguments Is Nothing, 0, s.Arguments.Count) Then
                     Dim IsCorrectFunction As Boolean = True
                     Dim ArgType As String
                     Dim i As Integer = 0

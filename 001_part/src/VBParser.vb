@@ -8,6 +8,8 @@ Imports System.Collections
 Public Class VBParser
         Private CurrentNamespace As String = "DEFAULT"
         Private CurrentClass As String
+        ' The names of the classes around CurrentClass, the innermost on top.
+        Private OuterClasses As New Stack
         Private CurrentModule As String
         Private CurrentStructure As String
         Private CurrentInterface As String
@@ -38,13 +40,15 @@ Public Class VBParser
         End Property
 
         ''' <summary>
-        ''' Uses only the first parenthesised group, matched non-greedily. "Sub F(ByVal x As
-        ''' Integer, y)" gives x of type Integer and y of type Object. Returns Nothing when there
-        ''' are no parentheses or they are empty, since .+? needs at least one character.
+        ''' Uses only the first parenthesised group, matched non-greedily, that is not a type
+        ''' parameter list "(Of T)". "Sub F(ByVal x As Integer, y)" gives x of type Integer and y of
+        ''' type Object. Returns Nothing when there are no parentheses or they are empty, since .+?
+        ''' needs at least one character. Optional, ParamArray, ByVal and ByRef before the name are
+        ''' skipped.
         ''' </summary>
         Public Shared Function ParseArguments(ByVal strLineString As String) As VBArgumentCollection
 
-            Dim RegExParse As New Regex("\((.+?)\)")
+            Dim RegExParse As New Regex("\((?!of )(.+?)\)", RegexOptions.IgnoreCase)
             Dim ParseResult As MatchCollection = RegExParse.Matches(strLineString)
             Dim strArgs As String
 
@@ -63,11 +67,11 @@ Public Class VBParser
             For Each strArg In strArgs.Split(","c)
                 Dim strArgTokens() As String = strArg.Trim.Split(" "c)
                 Dim Argument As New VBArgument
-                If Not (strArgTokens(0).ToLower = "byval" Or strArgTokens(0).ToLower = "byref") Then
-                    Argument.Name = strArgTokens(0)
-                Else
-                    Argument.Name = strArgTokens(1)
-                End If
+                Dim NameIndex As Integer = 0
+                While Array.IndexOf(New String() {"optional", "paramarray", "byval", "byref"}, strArgTokens(NameIndex).ToLower) <> -1
+                    NameIndex += 1
+                End While
+                Argument.Name = strArgTokens(NameIndex)
                 If strArgTokens.Length > 1 Then
                     Argument.Type = strArgTokens(Array.IndexOf(strArgTokens, "As") + 1)
                 Else
@@ -107,8 +111,10 @@ Public Class VBParser
                 CurrentNamespace = RootNamespace
             End If
             CurrentClass = String.Empty
+            OuterClasses.Clear()
             CurrentModule = String.Empty
             CurrentInterface = String.Empty
+            CurrentStructure = String.Empty
             CurrentEnum = Nothing
 
             Namespaces = New VBNamespaceCollection
@@ -143,6 +149,7 @@ Public Class VBParser
                     Case Token.TokenType.Class_
 
                         Dim newClass As VBClass = VBClass.Parse(Info)
+                        OuterClasses.Push(CurrentClass)
                         CurrentClass = newClass.Name
                         Namespaces.Item(CurrentNamespace).Classes.Add(newClass)
 
@@ -232,7 +239,10 @@ Public Class VBParser
                     Case Token.TokenType.Enum_
 
                         Dim newEnum As VBEnum = VBEnum.Parse(Info)
-                        GetCurrentSubroutineContainer().Enums.Add(newEnum)
+                        ' An enum outside any container has no place in the model and is skipped.
+                        If Not GetCurrentSubroutineContainer() Is Nothing Then
+                            GetCurrentSubroutineContainer().Enums.Add(newEnum)
+                        End If
 
                         If TypeOf (GetCurrentSubroutineContainer()) Is VBInterface Then
                             l.ClearComments()
@@ -279,9 +289,14 @@ Public Class VBParser
                         Else
                             CurrentNamespace = RootNamespace
                         End If
-                    ' End tokens clear the name without checking it matches the open container.
+                    ' End tokens clear the name without checking it matches the open container;
+                    ' End Class goes back to the enclosing class, if any.
                     Case Token.TokenType.EndClass_
-                        CurrentClass = ""
+                        If OuterClasses.Count > 0 Then
+                            CurrentClass = OuterClasses.Pop()
+                        Else
+                            CurrentClass = ""
+                        End If
                     Case Token.TokenType.EndStructure_
                         CurrentStructure = ""
                     Case Token.TokenType.EndModule_

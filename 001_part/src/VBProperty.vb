@@ -6,8 +6,8 @@ Public Class VBProperty
 
         ''' <summary>
         ''' The name is the word after "property", with everything from "(" on removed. The type is
-        ''' the word after the first "as": "Public Property Name() As String" gives "Name" and
-        ''' "String". With no "as" the type is "Object".
+        ''' the word after the first "as" outside the parentheses: "Public Property Name() As String"
+        ''' gives "Name" and "String". With no "as" the type is "Object".
         ''' </summary>
         Public Shared Function Parse(ByVal Info As ParseInformation) As VBProperty
             Dim newProperty As New VBProperty
@@ -17,6 +17,13 @@ Public Class VBProperty
             Dim iIndexOfAs As Integer
             Dim Name As String = LineStringTokens(Array.IndexOf(LineStringLowerTokens, "property") + 1)
             iIndexOfAs = Array.IndexOf(LineStringLowerTokens, "as") + 1
+            ' An "as" still inside the parameter parentheses types a parameter, so the next one is
+            ' taken: "Property Item(ByVal i As Integer) As String" gives "String".
+            Dim BeforeType As String = String.Join(" ", LineStringTokens, 0, iIndexOfAs)
+            While BeforeType.Split("("c).Length > BeforeType.Split(")"c).Length
+                iIndexOfAs = Array.IndexOf(LineStringLowerTokens, "as", iIndexOfAs) + 1
+                BeforeType = String.Join(" ", LineStringTokens, 0, iIndexOfAs)
+            End While
             newProperty.Name = regexParen.Replace(Name, "")
             ' IndexOf returned -1, plus 1 gives 0. So 0 means no "as" word was found.
             If iIndexOfAs <> 0 Then

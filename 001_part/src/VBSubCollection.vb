@@ -32,14 +32,15 @@ Public Class VBSubCollection
     End Property
 
     ''' <summary>
-    ''' Finds an overload. The name must match exactly, the argument count must equal Args.Count,
-    ''' and each type must match position by position ignoring case. The first such sub is returned,
-    ''' or Nothing if none matches.
+    ''' Finds an overload. The name must match exactly, the argument count must equal Args.Count
+    ''' (Arguments Nothing, as for empty parentheses, counts none), and each type must match
+    ''' position by position ignoring case. The first such sub is returned, or Nothing if none
+    ''' matches.
     ''' </summary>
     Public ReadOnly Property Item(ByVal Name As String, ByVal Args As VBTypeCollection) As VBSub
         Get
             For Each s As VBSub In List
-                If s.Name = Name AndAlso Args.Count = s.Arguments.Count Then
+                If s.Name = Name AndAlso Args.Count = If(s.Arguments Is Nothing, 0, s.Arguments.Count) Then
                     Dim IsCorrectSub As Boolean = True
                     Dim ArgType As String
                     Dim i As Integer = 0

@@ -71,6 +71,7 @@ Public Class VBParserTests
     <Fact>
     Public Sub FindsAnOverloadByItsArgumentTypes()
         Dim p As New VBParser("Public Class C" & vbCrLf & _
+            "  Public Sub F()" & vbCrLf & "  End Sub" & vbCrLf & _
             "  Public Sub F(ByVal a As Integer)" & vbCrLf & "  End Sub" & vbCrLf & _
             "  Public Sub F(ByVal a As String, ByVal b As Integer)" & vbCrLf & "  End Sub" & vbCrLf & _
             "  Public Function G(ByVal a As Integer) As Long" & vbCrLf & "    Exit Function" & vbCrLf & "  End Function" & vbCrLf & _
@@ -81,12 +82,32 @@ Public Class VBParserTests
         Dim Types As New VBTypeCollection
         Types.Add("string")
         Types.Add("integer")
-        Assert.Same(C.Subs.Item(1), C.Subs.Item("F", Types))
+        Assert.Same(C.Subs.Item(2), C.Subs.Item("F", Types))
         Types.RemoveAt(1)
         Assert.Null(C.Subs.Item("F", Types))
         Types.Clear()
+        Assert.Same(C.Subs.Item(0), C.Subs.Item("F", Types))
         Types.Add("long")
         Assert.Same(C.Functions.Item(1), C.Functions.Item("G", Types))
         Assert.Equal(1, C.Properties.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ParsesNestedClassesModifiersAndTypes()
+        Dim p As New VBParser("Namespace N" & vbCrLf & _
+            "  Public Enum Loose" & vbCrLf & "    A" & vbCrLf & "  End Enum" & vbCrLf & _
+            "  Public Class Outer" & vbCrLf & _
+            "    Public Enum Level As Byte" & vbCrLf & "      Low" & vbCrLf & "    End Enum" & vbCrLf & _
+            "    Public Class Inner" & vbCrLf & "    End Class" & vbCrLf & _
+            "    Public Function Twice(ByVal a As Integer)" & vbCrLf & "    End Function" & vbCrLf & _
+            "    Public Sub Pad(Optional ByVal width As Integer = 0)" & vbCrLf & "    End Sub" & vbCrLf & _
+            "    Public ReadOnly Property Pick(ByVal i As Integer) As String" & vbCrLf & "    End Property" & vbCrLf & _
+            "  End Class" & vbCrLf & _
+            "End Namespace" & vbCrLf)
+        Dim Outer As VBClass = p.ParseFile()("N").Classes("Outer")
+        Assert.Equal("Level", Outer.Enums(0).Name)
+        Assert.Equal("Object", Outer.Functions.Item(0).Type)
+        Assert.Equal("width", Outer.Subs.Item(0).Arguments(0).Name)
+        Assert.Equal("String", Outer.Properties.Item(0).Type)
     End Sub
 End Class
