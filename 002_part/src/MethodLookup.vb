@@ -45,7 +45,7 @@ Public Class MethodLookup
         If AssemblyFile.LastIndexOf(Path.DirectorySeparatorChar) <> -1 Then
             CurrentDirectory = AssemblyFile.Substring(0, AssemblyFile.LastIndexOf(Path.DirectorySeparatorChar)) & Path.DirectorySeparatorChar
         Else
-            CurrentDirectory = Environment.CurrentDirectory
+            CurrentDirectory = Environment.CurrentDirectory & Path.DirectorySeparatorChar
         End If
 
         Assemblies.Add(LoadedAssembly)
@@ -318,9 +318,9 @@ Public Class MethodLookup
         'determine if the current namespace was specifed
         If CType(SplitClass(0), String) = "" Then
             'if the code does not contain a fully qualified namespace
-            SearchNamespaces = ImportedNamespaces
-            ' Imported namespaces are searched before the parent namespace, and the first match
-            ' wins.
+            ' A copy, so the caller's list is left as it was. Imported namespaces are searched
+            ' before the parent namespace, and the first match wins.
+            SearchNamespaces = New ArrayList(ImportedNamespaces)
             SearchNamespaces.Add(ParentNamespace)
         Else
             'if the code does contain a fully qualified namespace
@@ -400,8 +400,8 @@ Public Class MethodLookup
             'add the class from the imported namespaces
             For Each CurrentImportedNamespace In ImportedNamespaces
                 ' An import that is not a known namespace is treated as Namespace.Class, e.g.
-                ' "System.Math" adds class Math in System.
-                If Not Tree.Contains(CurrentImportedNamespace) Then
+                ' "System.Math" adds class Math in System; one without a dot is skipped.
+                If Not Tree.Contains(CurrentImportedNamespace) AndAlso CurrentImportedNamespace.Contains(".") Then
                     Dim ImportedNamespace As String = _
                         CurrentImportedNamespace.Substring(0, CurrentImportedNamespace.LastIndexOf("."))
                     Dim ImportedClass As String = _

@@ -20,5 +20,6 @@ Public Class MethodLookupTests
         Assert.Equal("T:Sample.Shapes.Point", Lookup.SearchForName("Point", "Circle", "Sample.Shapes", New ArrayList))
         Assert.Null(Lookup.SearchForName("Square", "Circle", "Sample.Shapes", New ArrayList))
         Assert.Equal("T:System.String", Lookup.SearchForName("System.String", "Circle", "Sample.Shapes", New ArrayList))
+        Assert.Equal("P:Sample.Shapes.Circle.Radius", Lookup.SearchForName("Radius", "Circle", "Sample.Shapes", New ArrayList(New String() {"Sample"})))
     End Sub
 End Class
