@@ -8,7 +8,7 @@ Imports System.IO
 Public Class AssemblyUtitlities
     Public Shared Function LoadAssembly(ByVal FileName As String) As Assembly
 
-        Dim fs As FileStream = New FileStream(FileName, FileMode.Open)
+        Dim fs As FileStream = New FileStream(FileName, FileMode.Open, FileAccess.Read)
         Dim arrBuffer(fs.Length) As Byte
         fs.Read(arrBuffer, 0, arrBuffer.Length)
         fs.Close()
