@@ -114,8 +114,9 @@ Public Class DocGeneration
                     Dim strResolvedName As String = r.ResolveFullName(MethodLookUp, Container, ParentNamespace)
                     ' An unresolved reference leaves its tag as written.
                     If Not strResolvedName Is Nothing Then
-                        ' Escape makes dots and other characters in the name match literally.
-                        Dim myRegex3 As New Regex("<" & strTag & " cref=""" & Regex.Escape(r.ReferenceName) & """>.*?</" & strTag & ">", RegexOptions.IgnoreCase)
+                        ' Escape makes dots and other characters in the name and text match
+                        ' literally, so a tag with other text keeps its own.
+                        Dim myRegex3 As New Regex("<" & strTag & " cref=""" & Regex.Escape(r.ReferenceName) & """>" & Regex.Escape(tagContent) & "</" & strTag & ">", RegexOptions.IgnoreCase)
                         strComment = myRegex3.Replace(strComment, "<" & strTag & " cref=""" & strResolvedName & """>" & tagContent & "</" & strTag & ">")
 
                     End If
@@ -260,8 +261,8 @@ Public Class DocGeneration
             End If
             Dim blnNeedComma As Boolean = True
             ' Nothing means no overload with this count was found, so the name stays without
-            ' parentheses.
-            If Not args Is Nothing Then
+            ' parentheses, as it does for an overload without parameters.
+            If Not args Is Nothing AndAlso args.Length > 0 Then
                 strName &= "("
                 For i As Integer = 0 To args.Length - 1
 
@@ -343,10 +344,10 @@ Public Class DocGeneration
             sr = New StreamReader(strFile)
             RaiseEvent ParsingFile(strFile)
             Dim myParser As New VBParser(sr.ReadToEnd)
+            sr.Close()
             ' Must be set before ParseFile so that parsed namespaces carry the root namespace.
             myParser.RootNamespace = RootNamespace
             Namespaces = myParser.ParseFile()
-            sr.Close()
 
             For Each Namespace_ In Namespaces
                 Console.WriteLine(Tab & Namespace_.Name)
