@@ -120,7 +120,8 @@ Public Class VBFunctionCollection
 
     ''' <summary>
     ''' Same matching as the sub collection: exact name, equal argument count (none when Arguments
-    ''' is Nothing), and types compared ignoring case. The first match wins, and Nothing is returned otherwise.
+    ''' is Nothing), and types compared ignoring case. The first match wins, and Nothing is
+    ''' returned otherwise.
     ''' </summary>
     Public ReadOnly Property Item(ByVal Name As String, ByVal Args As VBTypeCollection) As VBFunction
         Get
