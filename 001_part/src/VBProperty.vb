@@ -6,8 +6,8 @@ Public Class VBProperty
 
         ''' <summary>
         ''' The name is the word after "property", with everything from "(" on removed. The type is
-        ''' the word after the first "as" outside the parentheses: "Public Property Name() As String"
-        ''' gives "Name" and "String". With no "as" the type is "Object".
+        ''' the word after the first "as" outside the parentheses: "Public Property Name() As
+        ''' String" gives "Name" and "String". With no "as" the type is "Object".
         ''' </summary>
         Public Shared Function Parse(ByVal Info As ParseInformation) As VBProperty
             Dim newProperty As New VBProperty
