@@ -98,10 +98,8 @@ Public Class VBParser
             End If
         End Function
         Public Function ParseFile() As VBNamespaceCollection
-            Dim strContent As String = mvar_Text
-            Dim l As New Lexer(strContent)
+            Dim l As New Lexer(mvar_Text)
             Dim ImportedNamespaces As New ArrayList
-            Dim regexParen As New Regex("\((.)*")
 
             ' Parse state is reset on every call, and a new namespace collection is built.
             ' Repeated calls therefore do not add to earlier results.
@@ -268,7 +266,6 @@ Public Class VBParser
                                 NewEnumMember.Name = Line.Split(" "c)(0)
                                 NewEnumMember.CommentLines = CurrentComments
                                 CurrentEnum.Members.Add(NewEnumMember)
-                                CurrentComments = Nothing
                                 ' A new list for each member, so no two members share comment
                                 ' lines.
                                 CurrentComments = New ArrayList
