@@ -70,10 +70,9 @@ Public Class DocGeneration
     Private Function ConvertComment(ByVal Code As ArrayList, ByVal Container As ISubroutineContainer, ByVal ParentNamespace As VBNamespace) As String
         Dim strComment As String
         Dim strLine As String
-        Dim myRegex As New Regex("^" & DocPrefix)
         ' Group 1 is the cref value and group 2 the tag text. The lazy matches keep several tags
         ' on one line apart. Self-closing tags are not matched and stay as written.
-        Dim strApatches() As String = {"<see cref=""(.*?)"">(.*?)</see>", "<seealso cref=""(.*?)"">(.*?)</seealso>", "<exception cref=""(.*?)"">(.*?)</exception>", "<permission cref=""(.*?)"">(.*?)</permission>"}
+        Dim strPatterns() As String = {"<see cref=""(.*?)"">(.*?)</see>", "<seealso cref=""(.*?)"">(.*?)</seealso>", "<exception cref=""(.*?)"">(.*?)</exception>", "<permission cref=""(.*?)"">(.*?)</permission>"}
 
         If Code Is Nothing Then
             Return ""
@@ -101,13 +100,13 @@ Public Class DocGeneration
             ' is removed.
             strComment = Regex.Replace(strComment, "^" & DocPrefix, "", RegexOptions.Multiline)
 
-            For Each strApatch As String In strApatches
-                Dim myRegex2 As New Regex(strApatch, RegexOptions.IgnoreCase)
+            For Each strPattern As String In strPatterns
+                Dim PatternRegex As New Regex(strPattern, RegexOptions.IgnoreCase)
                 ' Text between "<" and the first space, e.g. "<seealso cref=..." has its space at
                 ' 8, giving Substring(1, 7) = "seealso".
-                Dim strTag As String = strApatch.Substring(1, strApatch.IndexOf(" ") - 1)
+                Dim strTag As String = strPattern.Substring(1, strPattern.IndexOf(" ") - 1)
                 Dim m As Match
-                For Each m In myRegex2.Matches(strComment)
+                For Each m In PatternRegex.Matches(strComment)
                     Dim r As New Reference
                     r.ReferenceName = m.Groups.Item(1).Value
                     Dim tagContent As String = m.Groups.Item(2).Value
@@ -116,8 +115,8 @@ Public Class DocGeneration
                     If Not strResolvedName Is Nothing Then
                         ' Escape makes dots and other characters in the name and text match
                         ' literally, so a tag with other text keeps its own.
-                        Dim myRegex3 As New Regex("<" & strTag & " cref=""" & Regex.Escape(r.ReferenceName) & """>" & Regex.Escape(tagContent) & "</" & strTag & ">", RegexOptions.IgnoreCase)
-                        strComment = myRegex3.Replace(strComment, "<" & strTag & " cref=""" & strResolvedName & """>" & tagContent & "</" & strTag & ">")
+                        Dim TagRegex As New Regex("<" & strTag & " cref=""" & Regex.Escape(r.ReferenceName) & """>" & Regex.Escape(tagContent) & "</" & strTag & ">", RegexOptions.IgnoreCase)
+                        strComment = TagRegex.Replace(strComment, "<" & strTag & " cref=""" & strResolvedName & """>" & tagContent & "</" & strTag & ">")
 
                     End If
                 Next
@@ -259,15 +258,15 @@ Public Class DocGeneration
             Else
                 args = Me.AssemblyReflector.GetArguments(ParentNamespace.Name, ParentClass.Name, ".ctor", Subroutine.Arguments.Count)
             End If
-            Dim blnNeedComma As Boolean = True
+            Dim blnFirstArgument As Boolean = True
             ' Nothing means no overload with this count was found, so the name stays without
             ' parentheses, as it does for an overload without parameters.
             If Not args Is Nothing AndAlso args.Length > 0 Then
                 strName &= "("
                 For i As Integer = 0 To args.Length - 1
 
-                    If blnNeedComma Then
-                        blnNeedComma = False
+                    If blnFirstArgument Then
+                        blnFirstArgument = False
                     Else
                         strName &= ","
                     End If
@@ -300,13 +299,9 @@ Public Class DocGeneration
 
     Public Sub ParseFiles(ByVal files As ArrayList)
 
-        Try
-            ' Text written through WriteRaw is not encoded by the writer, which is why
-            ' ReplaceSpecialChars turns the listed non-ASCII characters into references first.
-            Writer = New XmlTextWriter(mvar_Destination, New ASCIIEncoding)
-        Catch ex As Exception
-            Throw ex
-        End Try
+        ' Text written through WriteRaw is not encoded by the writer, which is why
+        ' ReplaceSpecialChars turns the listed non-ASCII characters into references first.
+        Writer = New XmlTextWriter(mvar_Destination, New ASCIIEncoding)
 
         Writer.Formatting = Formatting.Indented
         Writer.Indentation = 3
@@ -331,7 +326,7 @@ Public Class DocGeneration
 
         For Each strFile In files
 
-            Dim SubroutineContainer As VBClass
+            Dim Class_ As VBClass
             Dim Interface_ As VBInterface
             Dim Module_ As VBModule
             Dim Namespace_ As VBNamespace
@@ -352,8 +347,8 @@ Public Class DocGeneration
             For Each Namespace_ In Namespaces
                 Console.WriteLine(Tab & Namespace_.Name)
 
-                For Each SubroutineContainer In Namespace_.Classes
-                    ProcessSubroutineContainerMember(SubroutineContainer, Namespace_)
+                For Each Class_ In Namespace_.Classes
+                    ProcessSubroutineContainerMember(Class_, Namespace_)
                 Next
                 For Each Interface_ In Namespace_.Interfaces
                     ProcessSubroutineContainerMember(Interface_, Namespace_)
@@ -375,7 +370,6 @@ Public Class DocGeneration
         Writer.WriteEndElement()
         Writer.Flush()
 
-        Writer.Flush()
         Try
             ' Errors on close are only logged, not thrown.
             Writer.Close()
