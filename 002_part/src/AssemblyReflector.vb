@@ -37,7 +37,7 @@ Public Class AssemblyReflector
         For Each Class_ In aTypes
             Dim strNamespace As String
             If Not Class_.Namespace Is Nothing Then
-                strNamespace = Class_.Namespace.ToString
+                strNamespace = Class_.Namespace
             Else
                 ' Types without a namespace go under "DEFAULT", the same key DocGeneration checks
                 ' on parsed namespaces.
@@ -56,8 +56,6 @@ Public Class AssemblyReflector
                 AddMethod(Method, strNamespace, Class_)
             Next
         Next
-
-        Assembly = Nothing
     End Sub
 
     Private Sub AddMethod(ByVal Method As MethodBase, ByVal strNamespace As String, ByVal Class_ As System.Type)
