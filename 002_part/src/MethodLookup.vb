@@ -123,17 +123,17 @@ Public Class MethodLookup
 
                 'add properties
                 For Each CurrentPropertyInfo As PropertyInfo In CurrentType.GetProperties
-                    Dim mvarProperty As New VBProperty
-                    mvarProperty.Name = CurrentPropertyInfo.Name
-                    mvarProperty.Type = CurrentPropertyInfo.PropertyType.ToString
-                    ContainerType.Properties.Add(mvarProperty)
+                    Dim NewProperty As New VBProperty
+                    NewProperty.Name = CurrentPropertyInfo.Name
+                    NewProperty.Type = CurrentPropertyInfo.PropertyType.ToString
+                    ContainerType.Properties.Add(NewProperty)
                 Next
 
                 'add Event
                 For Each CurrentEventInfo As EventInfo In CurrentType.GetEvents
-                    Dim mvarEvent As New VBEvent
-                    mvarEvent.Name = CurrentEventInfo.Name
-                    ContainerType.Events.Add(mvarEvent)
+                    Dim NewEvent As New VBEvent
+                    NewEvent.Name = CurrentEventInfo.Name
+                    ContainerType.Events.Add(NewEvent)
                 Next
 
                 'look for methods
@@ -148,31 +148,31 @@ Public Class MethodLookup
                     ' excluded, so properties are found only through the Properties list.
                     If Not CurrentMethodInfo.IsSpecialName Then
 
-                        Dim mvarMethodInfo As ISubroutine
+                        Dim NewSubroutine As ISubroutine
 
                         ' Void methods become subs and all others functions; subs are searched
                         ' before functions when resolving.
                         If CurrentMethodInfo.ReturnType.ToString = "System.Void" Then
-                            mvarMethodInfo = New VBSub
+                            NewSubroutine = New VBSub
                         Else
-                            mvarMethodInfo = New VBFunction
+                            NewSubroutine = New VBFunction
                         End If
 
                         'get the info for the method name
-                        mvarMethodInfo.Name = CurrentMethodInfo.Name
+                        NewSubroutine.Name = CurrentMethodInfo.Name
 
                         'get the info for the method arguments
                         For Each CurrentParameter As ParameterInfo In CurrentMethodInfo.GetParameters
                             ' The parameter type's FullName is what later appears in the method
                             ' signature, e.g. System.String.
-                            mvarMethodInfo.Arguments.Add( _
+                            NewSubroutine.Arguments.Add( _
                                 New VBArgument(CurrentParameter.Name, CurrentParameter.ParameterType.FullName))
                         Next
 
-                        If TypeOf mvarMethodInfo Is VBSub Then
-                            ContainerType.Subs.Add(CType(mvarMethodInfo, VBSub))
+                        If TypeOf NewSubroutine Is VBSub Then
+                            ContainerType.Subs.Add(CType(NewSubroutine, VBSub))
                         Else
-                            ContainerType.Functions.Add(CType(mvarMethodInfo, VBFunction))
+                            ContainerType.Functions.Add(CType(NewSubroutine, VBFunction))
                         End If
 
                     End If
@@ -184,9 +184,6 @@ Public Class MethodLookup
 
             Next
         Next
-
-        Assemblies = Nothing
-        CurrentAssembly = Nothing
 
     End Sub
 
@@ -201,7 +198,6 @@ Public Class MethodLookup
 
         ' Removes only one trailing "()", so "Foo(x)" is left unchanged.
         Dim FindExp As New Regex("\(\)$")
-        Dim SearchNamespaces As New ArrayList
 
         'try and locate the name from the CurrentNamespace
         Name = FindExp.Replace(Name, "").ToLower
@@ -454,14 +450,14 @@ Public Class MethodLookup
     ''' </summary>
     Private Function GetSubroutineSignature(ByVal Info As ISubroutine) As String
         Dim Arg As VBArgument
-        Dim ListCount As Boolean = True
+        Dim FirstArgument As Boolean = True
         If Info.Arguments.Count > 0 Then
             GetSubroutineSignature = "("
         End If
         For Each Arg In Info.Arguments
             ' Skips the comma before the first argument only.
-            If ListCount Then
-                ListCount = False
+            If FirstArgument Then
+                FirstArgument = False
             Else
                 GetSubroutineSignature &= ","
             End If
