@@ -81,9 +81,9 @@ Public Class VBModule
     Shared Function Parse(ByVal Info As ParseInformation) As VBModule
         Dim Result As New VBModule
 
-        Dim classline As String = Info.LineString
+        Dim ModuleLine As String = Info.LineString
 
-        Dim Parts() As String = classline.Split(" ")
+        Dim Parts() As String = ModuleLine.Split(" ")
         Result.Name = Parts(Parts.Length - 1)
 
         Result.CommentLines = Info.CommentLines
