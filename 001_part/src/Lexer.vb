@@ -160,8 +160,7 @@ Public Class Lexer
                     col = col + 1
                     ' Only a carriage return counts as a new line. A line feed is treated as
                     ' ordinary whitespace.
-                    If ch = ChrW(13) Then
-                        'Line Feed
+                    If ch = ControlChars.Cr Then
                         LineString = reader.GetLine
                         line = line + 1
                         col = 1
@@ -258,7 +257,7 @@ Public Class Lexer
                 col = col + 1
                 s = s & ch
                 'End Of Line
-                If ch = ChrW(13) Then
+                If ch = ControlChars.Cr Then
                     reader.UnGet()
                     Exit While
                 End If

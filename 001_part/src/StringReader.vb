@@ -41,9 +41,9 @@ Public Class StringReader
         End If
         Dim LineStart As Integer = 0
         If mvar_Position > 0 Then
-            LineStart = mvar_Text.LastIndexOf(ChrW(13), mvar_Position - 1) + 1
+            LineStart = mvar_Text.LastIndexOf(ControlChars.Cr, mvar_Position - 1) + 1
         End If
-        Dim LineEnd As Integer = mvar_Text.IndexOf(ChrW(13), mvar_Position)
+        Dim LineEnd As Integer = mvar_Text.IndexOf(ControlChars.Cr, mvar_Position)
         If LineEnd = -1 Then
             LineEnd = mvar_Text.Length
         End If
